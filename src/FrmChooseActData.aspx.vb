@@ -209,7 +209,7 @@ Partial Public Class FrmChooseActData
                     objCB.Enabled = True
                 End If
                 If Left(strAcpGroupNo, 1) = "_" Then
-                    MyWebTools.ObjCtrlTool.SetCtrlVal("LBdgAcpGroupNo", "")
+                    MyWebTools.ObjCtrlTool.SetCtrlVal(e.Item, "LBdgAcpGroupNo", "")
                 End If
                 If strAcvWExchNo <> "" OrElse strAcvWExchNo1 <> "" Then objCB.Enabled = False
 
@@ -252,7 +252,7 @@ Partial Public Class FrmChooseActData
                 strAcvWExchNo1 = Replace(MyWebTools.ObjCtrlTool.GetCtrlVal(e.Item, "LBdgAcvWExchNo1") & "", "&nbsp;", "")
 
                 If Left(strAcpGroupNo, 1) = "_" Then
-                    MyWebTools.ObjCtrlTool.SetCtrlVal("LBdgAcpGroupNo", "")
+                    MyWebTools.ObjCtrlTool.SetCtrlVal(e.Item, "LBdgAcpGroupNo", "")
                 End If
 
                 If strAcvWExchNo <> "" OrElse strAcvWExchNo1 <> "" Then objCB.Enabled = False
