@@ -367,7 +367,7 @@ Partial Public Class FrmChooseActData
                 End If
             End If
         Next
-        objDsrc.DefaultView.RowFilter = ""
+        If objDsrc Is Nothing = False Then objDsrc.DefaultView.RowFilter = ""
         Session.Item(TBSessionID.Value) = objDsrc
 
         objDdest.AcceptChanges()
