@@ -23,7 +23,7 @@ done
 [ -f /tmp/gba2-nginx.pid ] && kill "$(cat /tmp/gba2-nginx.pid)" 2>/dev/null || true
 pkill -f "fastcgi-mono-server4.exe" || true
 sleep 1
-export PATH="$PWD/stubs:$PATH" MONO_IOMAP=all
+export PATH="$PWD/stubs:$PATH"
 nohup fastcgi-mono-server4 --applications=/:"$PWD/src" --socket=tcp:127.0.0.1:9000 >/tmp/gba2-fastcgi.log 2>&1 &
 nginx -p "$PWD/" -c stubs/nginx.conf
 # the first request compiles the pages: wait for it
