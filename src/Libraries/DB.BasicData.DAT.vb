@@ -2,6 +2,7 @@ Imports ToolsFun
 
 Namespace Global.DB.BasicData.DAT
     ''' <summary>基本資料代碼表，傳回 Code, Name 兩欄</summary>
+    ''' <remarks>代碼、名稱、where 與 order 以外的參數，資料表無對應欄位，未使用</remarks>
     Public Class BasicDataDT
         ''' <summary>機關</summary>
         Public Shared Function GetDepDT(ByVal parDepCode As String, ByVal parDepName As String, ByVal parUpDepCode As String, ByVal parDepKind As String _

@@ -2,6 +2,7 @@ Imports ToolsFun
 
 Namespace Global.DB.LSBAct.DAT
     ''' <summary>施政計畫與預算科項代碼</summary>
+    ''' <remarks>機關、工作計畫、層級與顯示方式的參數，資料表無對應欄位，未使用</remarks>
     Public Class BaseCodeDT
         ''' <summary>某年度(代碼版本)於 parDateTxt 有效的計畫，Code 為「codCodeVer:分支計畫代碼」</summary>
         Public Shared Function GetDepPlanDT(ByVal parDepCode As String, ByVal parCodeVer As Integer, ByVal parWorkPlanCode As String, ByVal parSubPlanCode As String _

@@ -92,10 +92,10 @@ Namespace Global.ToolsFun
 
         ''' <summary>parValue 有值(非 Nothing、空白或 0)時，加入「And 欄位=參數」條件</summary>
         Public Shared Sub AddWhere(ByRef parWhereTxt As String, ByVal parParmList As DbClass.ParameterCollection _
-                                   , ByVal parColumn As String, ByVal parValue As Object, Optional ByVal parOperator As String = "=")
+                                   , ByVal parColumn As String, ByVal parValue As Object)
             If parValue Is Nothing OrElse parValue.ToString = "" OrElse parValue.ToString = "0" Then Exit Sub
             Dim strName As String = "@p" & parParmList.Count
-            parWhereTxt &= " And " & parColumn & parOperator & strName
+            parWhereTxt &= " And " & parColumn & "=" & strName
             parParmList.Add(New SqlParameter(strName, parValue))
         End Sub
     End Class

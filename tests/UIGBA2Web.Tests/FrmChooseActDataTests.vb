@@ -27,7 +27,7 @@ Public Class FrmChooseActDataTests
     Public Sub Filter_ListsTheMatchingRowsWithTheirBoxesAndLeavesOutTheChosen()
         AddPayRows("TW-F", "(1, 0, '_G1', NULL, NULL)", "(2, 7, 'G2', NULL, NULL)", "(3, 7, 'G3', 'TB-F', 'F3')")
         Exec("INSERT INTO actPayVisa1 (acpPayNo, acmNo, acmYear, acmWordNum, accKind, workDep, bgtDep, acvOutlayYear, acvPlanCode, acvOutlayCode, acpPayNo1, acvWExchNo1)" _
-             & " VALUES (4, 7, @y, 'TW-F', 'TK', 'TD1', 'TD1', @y, 'TP1', 'TO1', 1, 'X1'), (5, 7, @y, 'TW-F', 'ZZ', 'TD1', 'TD1', @y, 'TP1', 'TO1', 1, NULL)")
+             & " VALUES (4, 7, @y, @w, 'TK', 'TD1', 'TD1', @y, 'TP1', 'TO1', 1, 'X1'), (5, 7, @y, @w, 'ZZ', 'TD1', 'TD1', @y, 'TP1', 'TO1', 1, NULL)", "TW-F")
         Dim objPage As WebFormClient = New WebFormClient().Open(Dialog).Click("BtnFilter", Filter("TW-F"))
         Dim objRows = objPage.Rows("DataGrid1").ToDictionary(Function(r) r("AcpPayNo"))
         Assert.Equal({"1", "2", "3", "4"}, objPage.PayNos("DataGrid1"))

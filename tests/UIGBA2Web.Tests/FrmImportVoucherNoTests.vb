@@ -3,7 +3,7 @@ Public Class FrmImportVoucherNoTests
     Public Sub Upload_SetsTheVoucherNumbersOfTheBatchAndTellsTheCounts()
         AddPayRows("TW-I", "(1, 7, 'G1', 'TBI01', 'I1')", "(3, 7, 'G3', 'TBI01', 'I4')", "(4, 7, 'G4', 'TBI02', 'I1')")
         Exec("INSERT INTO actPayVisa1 (acpPayNo, acmNo, acmYear, acmWordNum, accKind, workDep, bgtDep, acvOutlayYear, acvPlanCode, acvOutlayCode, acpPayNo1, acvWTranBNo, acvWTranID, acvWTranID1)" _
-             & " VALUES (2, 7, @y, 'TW-I', 'TK', 'TD1', 'TD1', @y, 'TP1', 'TO1', 1, 'TBI01', 'I2', 'I3')")
+             & " VALUES (2, 7, @y, @w, 'TK', 'TD1', 'TD1', @y, 'TP1', 'TO1', 1, 'TBI01', 'I2', 'I3')", "TW-I")
         Dim strFile As String = "h" & vbTab & "h" & vbTab & "I1" & vbTab & "V1" & vbCrLf _
             & "h" & vbTab & "h" & vbTab & "I3" & vbTab & "V3" & vbCrLf _
             & "h" & vbTab & "h" & vbTab & "I2" & vbTab & "0" & vbCrLf _

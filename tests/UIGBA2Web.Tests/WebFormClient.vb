@@ -84,8 +84,8 @@ End Class
 Public Module TestData
     Public ReadOnly Year As Integer = Today.Year - 1911
 
-    ''' <summary>Runs SQL with @y as the current year, after the code rows that the tests' payment rows name</summary>
-    Public Sub Exec(ByVal parSql As String)
+    ''' <summary>Runs SQL with @y as the current year and @w as a word number, after the code rows that the tests' payment rows name</summary>
+    Public Sub Exec(ByVal parSql As String, Optional ByVal parWordNum As String = "")
         Using objCn As New NpgsqlConnection("Host=127.0.0.1;Database=gba2;Username=gba2;Password=gba2")
             objCn.Open()
             Using objCmd As New NpgsqlCommand("INSERT INTO basDep VALUES ('TD1', 'Test dep') ON CONFLICT DO NOTHING;" _
@@ -93,6 +93,7 @@ Public Module TestData
                 & " INSERT INTO bcdPlan VALUES (@y, 'TP1', 'Work', 'Sub', NULL, NULL) ON CONFLICT DO NOTHING;" _
                 & " INSERT INTO bcdOutlay VALUES (@y, 'TP1', 'TO1', 'Outlay') ON CONFLICT DO NOTHING; " & parSql, objCn)
                 objCmd.Parameters.AddWithValue("y", Year)
+                objCmd.Parameters.AddWithValue("w", parWordNum)
                 objCmd.ExecuteNonQuery()
             End Using
         End Using
@@ -100,9 +101,9 @@ Public Module TestData
 
     ''' <summary>Replaces the payment rows of a word number: each of parRows is "(acpPayNo, acmNo, acpGroupNo, acvWTranBNo, acvWTranID)"</summary>
     Public Sub AddPayRows(ByVal parWordNum As String, ByVal ParamArray parRows() As String)
-        Exec("DELETE FROM actPayVisa WHERE acmWordNum='" & parWordNum & "'; DELETE FROM actPayVisa1 WHERE acmWordNum='" & parWordNum & "';" _
+        Exec("DELETE FROM actPayVisa WHERE acmWordNum=@w; DELETE FROM actPayVisa1 WHERE acmWordNum=@w;" _
              & " INSERT INTO actPayVisa (acpPayNo, acmNo, acpGroupNo, acvWTranBNo, acvWTranID, acmYear, acmWordNum, accKind, workDep, bgtDep," _
-             & " acvOutlayYear, acvPlanCode, acvOutlayCode, acvMoney) SELECT *, @y, '" & parWordNum & "', 'TK', 'TD1', 'TD1', @y, 'TP1', 'TO1', 1234.5" _
-             & " FROM (VALUES " & String.Join(", ", parRows) & ") AS R")
+             & " acvOutlayYear, acvPlanCode, acvOutlayCode, acvMoney) SELECT *, @y, @w, 'TK', 'TD1', 'TD1', @y, 'TP1', 'TO1', 1234.5" _
+             & " FROM (VALUES " & String.Join(", ", parRows) & ") AS R", parWordNum)
     End Sub
 End Module
