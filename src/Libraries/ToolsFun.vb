@@ -43,10 +43,16 @@ Namespace Global.ToolsFun
             End Get
         End Property
 
-        Private Shared Function NewCommand(ByVal parFactory As DbProviderFactory, ByVal parSql As String, ByVal parParmList As DbClass.ParameterCollection _
+        Private Shared ReadOnly Property Factory As DbProviderFactory
+            Get
+                Return DbProviderFactories.GetFactory(ConnSetting.ProviderName)
+            End Get
+        End Property
+
+        Private Shared Function NewCommand(ByVal parSql As String, ByVal parParmList As DbClass.ParameterCollection _
                                            , ByVal parCn As DbConnection, ByVal parTrans As DbTransaction) As DbCommand
             If parCn Is Nothing Then
-                parCn = parFactory.CreateConnection()
+                parCn = Factory.CreateConnection()
                 parCn.ConnectionString = ConnSetting.ConnectionString
             End If
             Dim objCmd As DbCommand = parCn.CreateCommand()
@@ -67,7 +73,7 @@ Namespace Global.ToolsFun
         Public Shared Function GetDbExec(ByVal parSql As String, ByVal parParmList As DbClass.ParameterCollection _
                                          , Optional ByVal parCn As DbConnection = Nothing, Optional ByVal parTrans As DbTransaction = Nothing _
                                          , Optional ByVal parTimeOut As Integer = -1) As Integer
-            Dim objCmd As DbCommand = NewCommand(DbProviderFactories.GetFactory(ConnSetting.ProviderName), parSql, parParmList, parCn, parTrans)
+            Dim objCmd As DbCommand = NewCommand(parSql, parParmList, parCn, parTrans)
             If parTimeOut >= 0 Then objCmd.CommandTimeout = parTimeOut
             Dim blnOpen As Boolean = objCmd.Connection.State <> ConnectionState.Open
             If blnOpen Then objCmd.Connection.Open()
@@ -80,10 +86,9 @@ Namespace Global.ToolsFun
 
         ''' <summary>查詢 SQL，傳回 DataTable</summary>
         Public Shared Function GetDbDT(ByVal parSql As String, ByVal parParmList As DbClass.ParameterCollection) As DataTable
-            Dim objFactory As DbProviderFactory = DbProviderFactories.GetFactory(ConnSetting.ProviderName)
             Dim objDT As New DataTable
-            Using objDA As DbDataAdapter = objFactory.CreateDataAdapter()
-                objDA.SelectCommand = NewCommand(objFactory, parSql, parParmList, Nothing, Nothing)
+            Using objDA As DbDataAdapter = Factory.CreateDataAdapter()
+                objDA.SelectCommand = NewCommand(parSql, parParmList, Nothing, Nothing)
                 objDA.Fill(objDT)
                 objDA.SelectCommand.Connection.Dispose()
             End Using
