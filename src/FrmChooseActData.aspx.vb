@@ -305,7 +305,7 @@ Partial Public Class FrmChooseActData
             objDg_Cb_Act = MyWebTools.ObjCtrlTool.FindCtrl(objDg_Item, "CBdgSelect")
 
             strCkActKey = MyWebTools.ObjCtrlTool.GetCtrlVal(objDg_Item, "LBdgActKeys")
-            If strCkActKey <> "" Then
+            If strCkActKey <> "" AndAlso objDsrc Is Nothing = False Then
                 objDrNew = objDdest.NewRow()
                 '傳mapping資料及一筆datarow
                 GetDataRow(objDg_Item, objDrNew)
@@ -351,7 +351,7 @@ Partial Public Class FrmChooseActData
             If objDg_Cb_Act Is Nothing = False Then
                 If objDg_Cb_Act.Checked = True Then
                     strCkActKey = MyWebTools.ObjCtrlTool.GetCtrlVal(objDg_Item, "LBdgActKeys")
-                    If strCkActKey <> "" Then
+                    If strCkActKey <> "" AndAlso objDsrc Is Nothing = False Then
                         objDrNew = objDdest.NewRow()
                         '傳mapping資料及一筆datarow
                         GetDataRow(objDg_Item, objDrNew)
@@ -447,7 +447,7 @@ Partial Public Class FrmChooseActData
         For Each objDg_Item As DataGridItem In DataGrid1.Items
             objDg_Cb_Act = MyWebTools.ObjCtrlTool.FindCtrl(objDg_Item, "CBdgSelect")
             strCkActKey = MyWebTools.ObjCtrlTool.GetCtrlVal(objDg_Item, "LBdgActKeys")
-            If strCkActKey <> "" Then
+            If strCkActKey <> "" AndAlso objDg_Cb_Act.Enabled Then
                 objDrNew = objDdest.NewRow()
                 GetDataRow(objDg_Item, objDrNew)
                 objDsrc.DefaultView.RowFilter = " actKeys='" & strCkActKey & "'"

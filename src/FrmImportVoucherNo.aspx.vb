@@ -18,10 +18,11 @@ Partial Public Class FrmImportVoucherNo
         Dim strNFN As String
 
         Dim ImportPath As String = ConfigurationManager.AppSettings("GBAImportPath") & ""
-        ImportPath = Server.MapPath(ImportPath)
         If (ImportPath & "") = "" Then
             '若沒設定ImportPath資料夾,則在目前資料夾建立
-            ImportPath = Server.MapPath(".") & "\"
+            ImportPath = Server.MapPath(".")
+        Else
+            ImportPath = Server.MapPath(ImportPath)
         End If
 
         If Not Directory.Exists(ImportPath) Then
@@ -31,7 +32,12 @@ Partial Public Class FrmImportVoucherNo
         Dim srr As StreamReader
         If FileUpload1.HasFile Then
             strFName = FileUpload1.FileName '檔案名
-            strNFN = ImportPath & strFName
+            '只收文字檔，免得上傳的網頁在站台資料夾內被執行
+            If Not Path.GetExtension(strFName).Equals(".txt", StringComparison.OrdinalIgnoreCase) Then
+                WebMsgFun.Show("只能匯入文字檔(.txt)。")
+                Exit Sub
+            End If
+            strNFN = Path.Combine(ImportPath, strFName)
 
             If System.IO.File.Exists(strNFN) Then
                 System.IO.File.Delete(strNFN)
@@ -139,7 +145,7 @@ Partial Public Class FrmImportVoucherNo
         End Try
     End Function
 
-    Function SaveTextToFile(ByVal strData As String, ByVal FullPath As String, Optional ByVal ErrInfo As String = "") As Boolean
+    Function SaveTextToFile(ByVal strData As String, ByVal FullPath As String, Optional ByRef ErrInfo As String = "") As Boolean
         Dim bAns As Boolean = False
         Try
             Dim objReader As New StreamWriter(FullPath)

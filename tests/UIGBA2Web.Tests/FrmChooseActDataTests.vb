@@ -49,15 +49,16 @@ Public Class FrmChooseActDataTests
 
     <Fact>
     Public Sub SelectedAndSelectedAll_MoveRowsIntoTheChosenList()
-        AddPayRows("TW-S", "(1, 7, 'G1', NULL, NULL)", "(2, 7, 'G2', NULL, NULL)", "(3, 7, 'G3', NULL, NULL)")
+        AddPayRows("TW-S", "(1, 7, 'G1', NULL, NULL)", "(2, 7, 'G2', NULL, NULL)", "(3, 7, 'G3', NULL, NULL)", "(4, 0, 'G4', NULL, NULL)")
         Dim objPage As WebFormClient = New WebFormClient().Open(Dialog).Click("BtnFilter", Filter("TW-S"))
         objPage.Click("Selected", objPage.Checked("DataGrid1", "2"))
-        Assert.Equal({"1", "3"}, objPage.PayNos("DataGrid1"))
+        Assert.Equal({"1", "3", "4"}, objPage.PayNos("DataGrid1"))
         Assert.Equal({"2"}, objPage.PayNos("DataGrid2"))
         Assert.DoesNotContain("目前沒有選取任何一筆資料", objPage.Html)
 
+        '全部選取不移動無法選取的資料
         objPage.Click("SelectedAll")
-        Assert.Empty(objPage.Rows("DataGrid1"))
+        Assert.Equal({"4"}, objPage.PayNos("DataGrid1"))
         Assert.Equal({"1", "2", "3"}, objPage.PayNos("DataGrid2"))
 
         '主頁面以同一 SessionID 再開啟時，已選取的資料仍在
@@ -77,6 +78,13 @@ Public Class FrmChooseActDataTests
         objPage.Click("Remove", objPage.Checked("DataGrid2", "1", "3"))
         Assert.Equal({"1", "3"}, objPage.PayNos("DataGrid1"))
         Assert.Equal({"2"}, objPage.PayNos("DataGrid2"))
+
+        '工作階段已失效時移除
+        Dim objLost As WebFormClient = New WebFormClient().Open(Dialog)
+        objLost.Html = objPage.Html
+        Assert.Empty(objLost.Click("Remove", objLost.Checked("DataGrid2", "2")).Rows("DataGrid2"))
+        objLost.Html = objPage.Html
+        Assert.Empty(objLost.Click("ReMoveAll").Rows("DataGrid2"))
 
         objPage.Click("ReMoveAll")
         Assert.Equal({"1", "2", "3"}, objPage.PayNos("DataGrid1"))

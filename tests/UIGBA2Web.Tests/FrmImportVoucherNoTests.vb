@@ -13,6 +13,11 @@ Public Class FrmImportVoucherNoTests
         Assert.Contains("alert(""共有2個傳票號碼更新成功。\r\n共有1個傳票號碼(V4-LONGER-THAN-ITS-COLUMN)沒有更新成功。"")", objPage.Html)
         Assert.Contains("/src/Import/ABTBI01.txt</span>", objPage.Html)
 
+        '只收文字檔
+        objPage.Open("FrmImportVoucherNo.aspx").Click("btn_Upload", Nothing, "ABTBI01.aspx", strFile)
+        Assert.Contains("alert(""只能匯入文字檔(.txt)。"")", objPage.Html)
+        Assert.Contains("<span id=""lbFilePath""></span>", objPage.Html)
+
         objPage.Open("FrmChooseActData.aspx").Click("BtnFilter", New Dictionary(Of String, String) From {{"TBacmWordNum", "TW-I"}})
         Dim objRows = objPage.Rows("DataGrid1").ToDictionary(Function(r) r("AcpPayNo"))
         Assert.Equal("V1", objRows("1")("AcvWExchNo"))
