@@ -263,19 +263,19 @@ Partial Public Class FrmChooseActData
     End Sub
 
     Protected Sub BtnFilter_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnFilter.Click
-        Dim strActKeyxxx As String = ""
+        Dim strActKeyList As String = ""
         Dim strCkActKeyTxt As String
         Dim strWhereTxt As String
 
         For Each objDG_Item As DataGridItem In DataGrid2.Items
-            If strActKeyxxx <> Nothing Then strActKeyxxx = strActKeyxxx & ","
-            strActKeyxxx = strActKeyxxx & "'" & GetGrid2ItemActKey(objDG_Item) & "'"
+            If strActKeyList <> Nothing Then strActKeyList = strActKeyList & ","
+            strActKeyList = strActKeyList & "'" & GetGrid2ItemActKey(objDG_Item) & "'"
         Next
 
         strCkActKeyTxt = ""
-        If String.IsNullOrEmpty(strActKeyxxx) = False Then
+        If String.IsNullOrEmpty(strActKeyList) = False Then
             strCkActKeyTxt = " And Not  LTrim(acmYear) + ':'+ LTrim(acmNo)  + ':'+ LTrim(acvNo) + ':'+ LTrim(acmNo1)  + ':'+ LTrim(acvNo1) + ':'+ LTrim(acmNo2)  + ':'+ LTrim(acvNo2) + ':'+ LTrim(acpPayYear) + ':'+ LTrim(acpPayNo) + ':'+ LTrim(acvSubNo) + ':'+ LTrim(IsNull(acpPayNo1,0)) + ':'+ LTrim(IsNull(acvSubNo1,0))"
-            strCkActKeyTxt = strCkActKeyTxt & " In (" & strActKeyxxx & ")"
+            strCkActKeyTxt = strCkActKeyTxt & " In (" & strActKeyList & ")"
         End If
 
         strWhereTxt = strCkActKeyTxt
