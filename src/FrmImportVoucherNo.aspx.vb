@@ -47,8 +47,8 @@ Partial Public Class FrmImportVoucherNo
             FileUpload1.PostedFile.SaveAs(strNFN)
 
             '取檔案名
-            Dim atCDB() As String = Microsoft.VisualBasic.Right(strFName, Len(strFName) - 2).Split(".")
-            Dim parAcvWTranCompID As String = atCDB(0)
+            Dim strFNameParts() As String = Microsoft.VisualBasic.Right(strFName, Len(strFName) - 2).Split(".")
+            Dim strAcvWTranBNo As String = strFNameParts(0)
 
             Dim s As String = ""
 
@@ -69,7 +69,7 @@ Partial Public Class FrmImportVoucherNo
                         If UBound(datArray2) >= 3 Then
                             If Trim(datArray2(3)) <> "" AndAlso Trim(datArray2(3)) <> "0" Then
                                 Try
-                                    UpdateVoucherNo(parAcvWTranCompID, datArray2(2), datArray2(3))
+                                    UpdateVoucherNo(strAcvWTranBNo, datArray2(2), datArray2(3))
                                     iCntOk += 1
                                 Catch ex As Exception
                                     iCntErr += 1
