@@ -179,7 +179,7 @@ Partial Public Class FrmChooseActData
     End Sub
 
     Private Sub BindGrid1Data()
-        DataGrid1.DataSource = Defense_XSS.XSSHtmlEncode_DT(DirectCast(Me.ViewState.Item("objSourDT"), DataTable), 0)
+        DataGrid1.DataSource = Defense_XSS.XSSHtmlEncode_DT(Me.ViewState.Item("objSourDT"), 0)
         DataGrid1.DataBind()
     End Sub
 
@@ -390,7 +390,7 @@ Partial Public Class FrmChooseActData
         Dim objDrNew As DataRow
 
         objDdest = Session.Item(TBSessionID.Value)
-        objDsrc = CType(Me.ViewState.Item("objSourDT"), DataTable)
+        objDsrc = Me.ViewState.Item("objSourDT")
         strCkActKey = ""
 
         If objDdest Is Nothing Then
@@ -438,7 +438,7 @@ Partial Public Class FrmChooseActData
         Dim objDrNew As DataRow
 
         objDdest = Session.Item(TBSessionID.Value)
-        objDsrc = CType(Me.ViewState.Item("objSourDT"), DataTable)
+        objDsrc = Me.ViewState.Item("objSourDT")
         strCkActKey = ""
 
         If objDdest Is Nothing Then
