@@ -38,7 +38,7 @@ Namespace Global.DB.GBA2.DAT
             MsDbFun.AddWhere(strWhere, objParmList, "acmYear", parAcmYear)
             If parWorkStatus = enumWorkStatus.wsTran Then
                 strWhere &= " And acvWTranBNo=@tranBNo"
-                objParmList.Add(New SqlClient.SqlParameter("@tranBNo", If(parAcvWTranBNo, DBNull.Value)))
+                objParmList.Add(New SqlClient.SqlParameter("@tranBNo", parAcvWTranBNo))
             End If
             MsDbFun.AddWhere(strWhere, objParmList, "accKind", parAccKind)
             MsDbFun.AddWhere(strWhere, objParmList, "workDep", parWorkDep)
